@@ -13,6 +13,7 @@ mkdir -p .run
 install() {
     local packages="mono-complete mono-fastcgi-server4 nginx-light postgresql"
     dpkg -s $packages >/dev/null 2>&1 || { apt-get update && DEBIAN_FRONTEND=noninteractive apt-get install -y $packages; }
+    npm ci --prefix src --no-audit --no-fund
     dotnet build src/App.vbproj -v q -nologo
 }
 

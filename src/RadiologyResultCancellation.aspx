@@ -9,6 +9,10 @@
     <link href="../CSS/EMRPatientRecord.css" rel="stylesheet" type="text/css" />
     <link href="../css/NSStyle.css" rel="stylesheet" type="text/css" />
     <link href="../jqueryui/css/cupertino/jquery-ui-1.10.0.custom.css" rel="stylesheet" />
+    <link href="node_modules/jquery-ui-dist/jquery-ui.min.css" rel="stylesheet" />
+    <script src="node_modules/jquery/dist/jquery.min.js"></script>
+    <script src="node_modules/jquery-ui-dist/jquery-ui.min.js"></script>
+    <script src="Scripts/RadiologyResultCancellation.js"></script>
     <style>
         .divLoadStatus
         {
@@ -75,7 +79,7 @@
                                         <select runat="server" id="cmbSearchType">
                                             <option value="B">Bill#</option>
                                             <option value="P">Patient#</option>
-                                            <option value="0">Order#</option>
+                                            <option value="O">Order#</option>
                                             <option value="D">Bill Date</option>
                                         </select></td>
                                      

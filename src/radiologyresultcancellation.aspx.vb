@@ -252,11 +252,16 @@ Partial Class Radiology_RadiologyResultCancellation
         txtFromDate.Value = New GenFunction().GetDateString(DateAdd(DateInterval.Day, (-_MasterSettings.QueryBackDays), Date.Now), "dd/MM/yyyy")
         txtToDate.Value = New GenFunction().GetDateString(DateTime.Now, "dd/MM/yyyy")
         cmbSearchType.Value = "B"
+        hidSearchType.Value = "B"
         txtSearchType.Value = ""
         rptCancel.DataSource = Nothing
         rptCancel.DataBind()
         LoadMandatoryFields()
         _genFun.RunScript(Me, "SetDatatable();", True)
         _genFun.RunScript(Me, "$('#txtSearchType').attr('onkeypress','return NumbersOnly(event);');", True)
+    End Sub
+
+    Protected Sub CloseButton_Click(sender As Object, e As EventArgs) Handles CloseButton.Click
+        _genFun.RunScript(Me, "window.close();", False)
     End Sub
 End Class
