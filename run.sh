@@ -2,7 +2,7 @@
 # bash run.sh start: installs what is missing, builds, brings up PostgreSQL (the database loaded from db/ when absent),
 #                    the Mono fastcgi server and nginx, and prints the screen's address.
 # bash run.sh test:  the same on a database loaded afresh, then runs the tests and stops what it started.
-# bash run.sh stop:  stops the fastcgi server and nginx that it started.
+# bash run.sh stop:  stops the fastcgi server, nginx and PostgreSQL where it started them.
 set -euo pipefail
 cd "$(dirname "$0")"
 top=$PWD
@@ -22,6 +22,8 @@ stop() {
         [ -f "$f" ] && kill "$(cat "$f")" 2>/dev/null || true
         rm -f "$f"
     done
+    [ -f .run/postgres.started ] && pg_ctlcluster 15 main stop && rm .run/postgres.started
+    return 0
 }
 
 psql_as_postgres() { su postgres -c "psql -v ON_ERROR_STOP=1 -q $*"; }
@@ -29,7 +31,7 @@ psql_as_postgres() { su postgres -c "psql -v ON_ERROR_STOP=1 -q $*"; }
 start() {
     install
     stop
-    pg_ctlcluster 15 main start >/dev/null 2>&1 || true
+    pg_ctlcluster 15 main status >/dev/null 2>&1 || { pg_ctlcluster 15 main start; touch .run/postgres.started; }
     psql_as_postgres "-tc \"SELECT 1 FROM pg_roles WHERE rolname = 'cas'\"" | grep -q 1 || psql_as_postgres "-c \"CREATE ROLE cas LOGIN PASSWORD 'cas'\""
     [ "${1:-}" = fresh ] && psql_as_postgres "-c 'DROP DATABASE IF EXISTS cas WITH (FORCE)'"
     if ! psql_as_postgres "-tc \"SELECT 1 FROM pg_database WHERE datname = 'cas'\"" | grep -q 1; then
@@ -48,8 +50,8 @@ start() {
 }
 
 run_tests() {
-    start fresh
     trap stop EXIT
+    start fresh
     dotnet build tests/Tests.vbproj -v q -nologo
     mono "${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net462/xunit.console.exe" tests/bin/Debug/net48/Tests.dll
 }
