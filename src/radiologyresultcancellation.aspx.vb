@@ -136,7 +136,7 @@ Partial Class Radiology_RadiologyResultCancellation
                 Dim resltObj As Object
                 Dim _resultCancelList As New List(Of RadiologyResultCancelDTO)
 
-                Dim sPath As String = System.Environment.GetCommandLineArgs(0)
+                Dim sPath As String = AppRelativeVirtualPath
                 Dim FileName As String = System.IO.Path.GetFileName(sPath)
                 Dim ErrorTypemandatory As String
                 Dim Reasonmandatory As String
@@ -211,6 +211,7 @@ Partial Class Radiology_RadiologyResultCancellation
                 End If
             End If
         Catch ex As Exception
+            _genFun.RunScript(Me, "ShowError('Error','Result Not Cancelled')", False)
             _genFun.AddToLogFile("Method : " & MethodInfo.GetCurrentMethod.Name & " , Exception: " & ex.Message & _
                                      " Exception Path : " & System.Web.HttpContext.Current.Request.RawUrl, ex, "", "")
         End Try
