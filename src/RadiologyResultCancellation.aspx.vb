@@ -14,8 +14,8 @@ Partial Class Radiology_RadiologyResultCancellation
             Dim _MasterSettings As Cylaza.Sysatro.CAS.Core.RadiologyParameterDTO
             Dim _MasterSettingsBLL As New Cylaza.Sysatro.CAS.Domain.RadiologyBLL
             _MasterSettings = _MasterSettingsBLL.GetRadiologyParaMeterSettings(Session("HoCode"), Session("OutletCode"))
-            txtFromDate.Value = New GenFunction().GetDateString(DateAdd(DateInterval.Day, (-_MasterSettings.QueryBackDays), Date.Now), "dd/MM/yyyy")
-            txtToDate.Value = New GenFunction().GetDateString(DateTime.Now, "dd/MM/yyyy")
+            txtFromDate.Value = _genFun.GetDateString(DateAdd(DateInterval.Day, (-_MasterSettings.QueryBackDays), Date.Now), "dd/MM/yyyy")
+            txtToDate.Value = _genFun.GetDateString(DateTime.Now, "dd/MM/yyyy")
             LoadMandatoryFields()
         Else
             _genFun.RunScript(Me, "FromDatePicker();ToDatePicker();SetDatatable();", False)
@@ -84,7 +84,7 @@ Partial Class Radiology_RadiologyResultCancellation
             rptCancel.DataSource = _SelectedDatatable
             rptCancel.DataBind()
             _genFun.RunScript(Me, "SetDatatable();", True)
-            Dim _radioparameter As New RadiologyParameterDTO
+            Dim _radioparameter As RadiologyParameterDTO
 
             _radioparameter = New RadiologyBLL().GetRadiologyParaMeterSettings(Session("HoCode"), Session("OutletCode"))
             If _radioparameter.orderAcceptenceRequResultEntry = "N" Then
@@ -96,7 +96,7 @@ Partial Class Radiology_RadiologyResultCancellation
     Protected Sub rptCancel_ItemDataBound(sender As Object, e As System.Web.UI.WebControls.RepeaterItemEventArgs) Handles rptCancel.ItemDataBound
         Dim dtErrtype As DataTable = New RadiologyBLL().GetErrorTypes()
         If (e.Item.ItemType = ListItemType.Item Or e.Item.ItemType = ListItemType.AlternatingItem) Then
-            Dim cmbErrType As New HtmlSelect
+            Dim cmbErrType As HtmlSelect
             cmbErrType = e.Item.FindControl("cmbErrType")
             If Not IsNothing(dtErrtype) Then
                 cmbErrType.DataSource = dtErrtype
@@ -199,7 +199,6 @@ Partial Class Radiology_RadiologyResultCancellation
                         End If
                     End With
                 Next
-                resltObj = New Object()
                 resltObj = New RadiologyBLL().SaveCancelResult(_resultCancelList)
                 If TypeOf (resltObj) Is Boolean Then
                     If CType(resltObj, Boolean) Then
@@ -239,7 +238,6 @@ Partial Class Radiology_RadiologyResultCancellation
                 ViewState("Madatory") = Nothing
             End If
         Catch ex As Exception
-            Dim _genFun As New GenFunction
             _genFun.RunScript(Me, "ShowError('Error','Failed to load mandatory fields !')", True)
             _genFun.AddToLogFile("Method : " & MethodInfo.GetCurrentMethod.Name & " , Exception: " & ex.Message & _
                            " Exception Path : " & System.Web.HttpContext.Current.Request.RawUrl, ex, "", "")
@@ -250,8 +248,8 @@ Partial Class Radiology_RadiologyResultCancellation
         Dim _MasterSettings As Cylaza.Sysatro.CAS.Core.RadiologyParameterDTO
         Dim _MasterSettingsBLL As New Cylaza.Sysatro.CAS.Domain.RadiologyBLL
         _MasterSettings = _MasterSettingsBLL.GetRadiologyParaMeterSettings(Session("HoCode"), Session("OutletCode"))
-        txtFromDate.Value = New GenFunction().GetDateString(DateAdd(DateInterval.Day, (-_MasterSettings.QueryBackDays), Date.Now), "dd/MM/yyyy")
-        txtToDate.Value = New GenFunction().GetDateString(DateTime.Now, "dd/MM/yyyy")
+        txtFromDate.Value = _genFun.GetDateString(DateAdd(DateInterval.Day, (-_MasterSettings.QueryBackDays), Date.Now), "dd/MM/yyyy")
+        txtToDate.Value = _genFun.GetDateString(DateTime.Now, "dd/MM/yyyy")
         cmbSearchType.Value = "B"
         hidSearchType.Value = "B"
         txtSearchType.Value = ""
